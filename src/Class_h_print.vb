@@ -1,0 +1,3 @@
+Public Class Class_h_print
+
+End Class

@@ -1,0 +1,3 @@
+Public Class h_datum
+
+End Class
