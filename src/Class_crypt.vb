@@ -63,7 +63,7 @@ Public Class Class_crypt
         End If
         Dim xkey As String = ""
         Dim xInitVect As String = ""
-        If Len(f.crypt_key.Text) < 0 Then
+        If Len(f.crypt_key.Text) > 0 Then
 
             If Len(f.crypt_IV.Text) = 0 Then
                 xmeldung = "'Initialization Vector' wurde nicht eingegeben."
