@@ -1,16 +1,6 @@
 Public Class class_h_file
     Public Shared Function exists(ByVal xdatei As String) As Boolean
-        Dim rueck As Boolean = False
-
-        Try
-            If System.IO.File.Exists(xdatei) Then
-                rueck = True
-            End If
-        Catch ex As Exception
-            rueck = False
-        End Try
-
-        exists = rueck
+        exists = System.IO.File.Exists(xdatei)
     End Function
 
     Public Shared Function filename_get(ByVal xdatei As String) As String
