@@ -68,9 +68,13 @@ Public Class Class_h_environment
         Dim count As Integer = 0
         Dim namelist As Process() = System.Diagnostics.Process.GetProcesses
         For i As Integer = 0 To namelist.Length - 1
-            If (LCase(xprocess_name) = LCase(namelist(i).ProcessName)) Then
-                count = count + 1
-            End If
+            Try
+                If (LCase(xprocess_name) = LCase(namelist(i).ProcessName)) Then
+                    count = count + 1
+                End If
+            Catch ex As InvalidOperationException
+                ' the process has ended while the list was read: not counted
+            End Try
         Next i
 
         Return count
