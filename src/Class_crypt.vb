@@ -277,10 +277,14 @@ Public Class Class_crypt
         Else
             xutf = "0"
         End If
-        Class_h.ini_schreiben(vini_datei, "Datei", xdatei_eingabe)
-        Class_h.ini_schreiben(vini_datei, "crypt_key", xkey)
-        Class_h.ini_schreiben(vini_datei, "crypt_iv", xiv)
-        Class_h.ini_schreiben(vini_datei, "crypt_utf16", xutf)
+        Dim xok As Boolean = Class_h.ini_schreiben(vini_datei, "Datei", xdatei_eingabe)
+        xok = Class_h.ini_schreiben(vini_datei, "crypt_key", xkey) And xok
+        xok = Class_h.ini_schreiben(vini_datei, "crypt_iv", xiv) And xok
+        xok = Class_h.ini_schreiben(vini_datei, "crypt_utf16", xutf) And xok
+        If xok = False Then
+            status_fehler_show("Die INI-Datei '" & vini_datei & "' konnte nicht geschrieben werden (" & Class_h.error_description & ").", True)
+            Exit Function
+        End If
         status_show("Die INI-datei wurde neu erstellt.", False)
     End Function
 #End Region 'Methods

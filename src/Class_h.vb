@@ -187,7 +187,7 @@ Public Class Class_h
             xeintrag = LCase(xeintrag)
             While sr.Peek() <> -1
                 xzeile = sr.ReadLine()
-                If LCase(Microsoft.VisualBasic.Left(xzeile, Microsoft.VisualBasic.Len(xeintrag))) = xeintrag Then
+                If LCase(Microsoft.VisualBasic.Left(xzeile, Microsoft.VisualBasic.Len(xeintrag))) = xeintrag AndAlso Microsoft.VisualBasic.Left(Trim(Replace(Microsoft.VisualBasic.Mid(xzeile, Microsoft.VisualBasic.Len(xeintrag) + 1), Chr(9), "")), 1) = "=" Then
                     xzeile = Microsoft.VisualBasic.Mid(xzeile, Microsoft.VisualBasic.Len(xeintrag) + 1)
                     If InStr(xzeile, "'") > 0 Then
                         xzeile = Microsoft.VisualBasic.Left(xzeile, InStr(xzeile, "'") - 1)
@@ -246,31 +246,31 @@ Public Class Class_h
             'Alle Attribute Lesen und übernehmen
 
             If Class_h_file.exists(xdatei) Then
-                Dim sr As System.IO.StreamReader
                 fs = New System.IO.FileStream(xdatei, System.IO.FileMode.Open, System.IO.FileAccess.Read, System.IO.FileShare.Read)
-                sr = New System.IO.StreamReader(fs, System.Text.Encoding.Default)
+                Using sr As New System.IO.StreamReader(fs, System.Text.Encoding.Default)
 
 
-                xeintrag = LCase(xeintrag)
-                While sr.Peek() <> -1
-                    xzeile = sr.ReadLine()
-                    Dim xpos As Integer = InStr(xzeile, "=")
-                    If xpos > 0 Then
-                        xwert_alt = LCase(Trim(Left(xzeile, xpos - 1)))
-                        xNode = xXml.CreateNode(Xml.XmlNodeType.Attribute, xwert_alt, "")
+                    xeintrag = LCase(xeintrag)
+                    While sr.Peek() <> -1
+                        xzeile = sr.ReadLine()
+                        Dim xpos As Integer = InStr(xzeile, "=")
+                        If xpos > 0 Then
+                            xwert_alt = LCase(Trim(Left(xzeile, xpos - 1)))
+                            xNode = xXml.CreateNode(Xml.XmlNodeType.Attribute, xwert_alt, "")
 
-                        If xwert_alt = LCase(xeintrag) Then
-                            xwert_alt = xwert_neu
-                            xEintrag_gefunden = True
-                        Else
-                            xwert_alt = Mid(xzeile, xpos + 1)
+                            If xwert_alt = LCase(xeintrag) Then
+                                xwert_alt = xwert_neu
+                                xEintrag_gefunden = True
+                            Else
+                                xwert_alt = Mid(xzeile, xpos + 1)
+                            End If
+                            xNode.Value = xwert_alt
+                            xNodeRoot.Attributes.Append(CType(xNode, System.Xml.XmlAttribute))
                         End If
-                        xNode.Value = xwert_alt
-                        xNodeRoot.Attributes.Append(CType(xNode, System.Xml.XmlAttribute))
-                    End If
-                End While
-                sr.Close()
-                fs.Close()
+                    End While
+                    sr.Close()
+                    fs.Close()
+                End Using
             End If
 
             If xEintrag_gefunden = False Then
@@ -293,10 +293,10 @@ Public Class Class_h
 
             sw.Close()
             fs.Close()
-
+            ini_schreiben = True
 
         Catch ex As System.Exception
-
+            error_description = [Err].Description
         End Try
     End Function
     '---------------------------------------------------------------------------------------------------------------------------

@@ -52,12 +52,21 @@ Public Class IniTests
         End Using
 
         Assert.Equal(xvorher, File.ReadAllText(xini))
+
+        '-- INI nicht schreibbar: Fehler statt Erfolgsmeldung
+        vini_datei = xverz & "weg/CryptFile.ini"
+        form_setzen(xquelle, "geheim", "vektor", False, "")
+        Using Dialog_antworten.mit(DialogResult.Yes)
+            Call New Class_crypt().ini_write()
+        End Using
+        Assert.StartsWith("Die INI-Datei '" & vini_datei & "' konnte nicht geschrieben werden", f.status_fehler.Text)
+        Assert.NotEqual("Die INI-datei wurde neu erstellt.", f.Status.Text)
     End Sub
 
     <Fact>
     Sub ini_einlesen_ignoriert_gross_klein_und_kommentar()
         Dim xdatei As String = xverz & "probe.ini"
-        File.WriteAllLines(xdatei, {"DATEI = /tmp/a.txt ' Kommentar", "crypt_key=geheim"})
+        File.WriteAllLines(xdatei, {"Dateiname=x.txt", "DATEI = /tmp/a.txt ' Kommentar", "crypt_key=geheim"})
 
         Assert.Equal("/tmp/a.txt", Class_h.ini_einlesen(xdatei, "Datei"))
         Assert.Equal("", Class_h.ini_einlesen(xdatei, "crypt_iv"))
@@ -66,8 +75,8 @@ Public Class IniTests
 
     <Fact>
     Sub ini_schreiben_ersetzt_eintrag_und_behaelt_andere()
-        Class_h.ini_schreiben(xini, "crypt_key", "alt")
-        Class_h.ini_schreiben(xini, "CRYPT_KEY", "neu")
+        Assert.True(Class_h.ini_schreiben(xini, "crypt_key", "alt"))
+        Assert.True(Class_h.ini_schreiben(xini, "CRYPT_KEY", "neu"))
 
         Assert.Equal({"bezeichnung=Probe", "specialversion=sv9", "crypt_key=neu"}, File.ReadAllLines(xini))
     End Sub
