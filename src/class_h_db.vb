@@ -38,6 +38,7 @@ Public Class class_h_db
             '-- Create Access Database programmatically
             Dim cat = CreateObject("ADOX.Catalog")
             cat.create("Provider=Microsoft.Jet.OLEDB.4.0; Data Source=" & xfilename)
+            db_create_AccessDB = True
         End Function
 
 
@@ -100,10 +101,10 @@ Public Class class_h_db
                 End If
                 '-- Defaulteinstellungen setzen
                 db_set_default()
+                db_close = True
             Catch ex As Exception
                 Return False
             Finally
-                db_close = True
             End Try
         End Function
 
@@ -181,12 +182,11 @@ Public Class class_h_db
                 Else
                     get_double = cmd.ExecuteScalar
                 End If
-
-                db_close()
             Catch ex As Exception
                 Class_h.error_description = Err.Description
                 Class_h_log.write_log(Allgemein.vlog_eventlog, Allgemein.vlog_file, Allgemein.vlog_table, True, "get_double()", xsql, Err.Description)
             Finally
+                db_close()
             End Try
         End Function
 
@@ -211,12 +211,11 @@ Public Class class_h_db
                 Else
                     get_boolean = cmd.ExecuteScalar
                 End If
-
-                db_close()
             Catch ex As Exception
                 Class_h.error_description = Err.Description
                 Class_h_log.write_log(Allgemein.vlog_eventlog, Allgemein.vlog_file, Allgemein.vlog_table, True, "get_boolean()", xsql, Err.Description)
             Finally
+                db_close()
             End Try
         End Function
 
@@ -240,12 +239,12 @@ Public Class class_h_db
                 Else
                     get_date = cmd.ExecuteScalar
                 End If
-                db_close()
-                db_set_default()
             Catch ex As Exception
                 Class_h.error_description = Err.Description
                 Class_h_log.write_log(Allgemein.vlog_eventlog, Allgemein.vlog_file, Allgemein.vlog_table, True, "get_date()", xsql, Err.Description)
             Finally
+                db_close()
+                db_set_default()
             End Try
         End Function
 
@@ -270,11 +269,11 @@ Public Class class_h_db
                 Else
                     get_string = Trim(cmd.ExecuteScalar)
                 End If
-                db_close()
             Catch ex As Exception
                 Class_h.error_description = Err.Description
                 Class_h_log.write_log(Allgemein.vlog_eventlog, Allgemein.vlog_file, Allgemein.vlog_table, True, "get_sring()", xsql, Err.Description)
             Finally
+                db_close()
             End Try
         End Function
 
@@ -366,8 +365,8 @@ Public Class class_h_db
                 Class_h_log.write_log(Allgemein.vlog_eventlog, Allgemein.vlog_file, Allgemein.vlog_table, True, "dv_execute()", "SQL: " + xsql, Err.Description)
                 Class_h.error_description = Err.Description
                 Db_execute = -1
-                db_close()
                 If xopen = False Then
+                    db_close()
                     db_set_default()
                 End If
             Finally
@@ -582,8 +581,8 @@ Public Class class_h_db
             End Select
 
             rueck = Format(xzahl, str_format)
-            rueck = Replace(rueck, ".", "")
-            rueck = Replace(rueck, ",", ".")
+            rueck = Replace(rueck, System.Globalization.NumberFormatInfo.CurrentInfo.NumberGroupSeparator, "")
+            rueck = Replace(rueck, System.Globalization.NumberFormatInfo.CurrentInfo.NumberDecimalSeparator, ".")
 
             sql_zahl = rueck
         End Function
@@ -607,7 +606,7 @@ Public Class class_h_db
             Dim rueck As String
 
             rueck = " BETWEEN '" & Format(xvon, "dd") & "-" & Format(xvon, "MM") & "-" & Format(xvon, "yyyy") & " 00:00:00'"
-            rueck = rueck & " AND '" & Format(xbis, "dd") & "-" & Format(xbis, "MM") & "-" & Format(xbis, "yyyy") & "' "
+            rueck = rueck & " AND '" & Format(xbis, "dd") & "-" & Format(xbis, "MM") & "-" & Format(xbis, "yyyy") & " 23:59:59' "
 
             Return rueck
         End Function
