@@ -48,11 +48,13 @@ Public Class Class_Allgemein
 
         rect = New Rectangle(voffset_schatten, f.Height - voffset_schatten, f.Width, f.Height)
         brush_u = New LinearGradientBrush(rect, Color.DarkGray, Color.WhiteSmoke, LinearGradientMode.Vertical)
-        e.Graphics.FillRectangle(Brushes.DarkGray, rect)
+        e.Graphics.FillRectangle(brush_u, rect)
+        brush_u.Dispose()
 
         rect = New Rectangle(f.Width - voffset_schatten, voffset_schatten, f.Width, f.Height)
         brush_o = New LinearGradientBrush(rect, Color.DarkGray, Color.WhiteSmoke, LinearGradientMode.Horizontal)
-        e.Graphics.FillRectangle(Brushes.DarkGray, rect)
+        e.Graphics.FillRectangle(brush_o, rect)
+        brush_o.Dispose()
 
     End Sub
 

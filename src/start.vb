@@ -74,13 +74,13 @@ Public Class start
     Private Sub datei_btn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles datei_btn.Click
         Dim o_starter As String = ""
 
-        If Len(Allgemein.f.datei.Text) > 0 Then
-            o_starter = IO.Path.GetDirectoryName(Allgemein.f.datei.Text)
-        End If
-
         Try
-            ' A directory that no longer exists, or any error while checking, falls back to the
-            ' current directory.
+            If Len(Allgemein.f.datei.Text) > 0 Then
+                o_starter = IO.Path.GetDirectoryName(Allgemein.f.datei.Text)
+            End If
+
+            ' A path that is not valid, a directory that no longer exists, or any error while
+            ' checking, falls back to the current directory.
             If o_starter <> "" Then
                 If class_h_directory.exists(o_starter) = False Then
                     o_starter = ""
