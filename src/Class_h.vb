@@ -123,7 +123,8 @@ Public Class Class_h
             rm.Clear()
             Return plainText
         Catch ex As Exception
-            Return ""
+            error_description = [Err].Description
+            Return Nothing 'falscher Key oder beschaedigte Daten: nicht "" wie ein leerer Klartext
         End Try
 
     End Function
@@ -266,6 +267,10 @@ Public Class Class_h
                             End If
                             xNode.Value = xwert_alt
                             xNodeRoot.Attributes.Append(CType(xNode, System.Xml.XmlAttribute))
+                        Else 'Kommentar, Abschnitt oder Leerzeile unveraendert behalten (Grossbuchstaben: kein eingelesener Eintrag heisst so)
+                            xNode = xXml.CreateNode(Xml.XmlNodeType.Attribute, "Zeile_" & xNodeRoot.Attributes.Count, "")
+                            xNode.Value = xzeile
+                            xNodeRoot.Attributes.Append(CType(xNode, System.Xml.XmlAttribute))
                         End If
                     End While
                     sr.Close()
@@ -288,6 +293,7 @@ Public Class Class_h
                 xzeile = LCase(xXml.FirstChild.Attributes(i).Name.ToString)
                 xzeile = xzeile & "="
                 xzeile = xzeile & xXml.FirstChild.Attributes(i).InnerText.ToString
+                If xXml.FirstChild.Attributes(i).Name.StartsWith("Zeile_") Then xzeile = xXml.FirstChild.Attributes(i).InnerText
                 sw.WriteLine(xzeile)
             Next
 
