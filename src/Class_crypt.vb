@@ -154,13 +154,13 @@ Public Class Class_crypt
         Dim iBytesRead As Long
         Dim iBytesTotal As Long
         Try
-            Dim xFil As Byte()
+            Dim xkey_byte As Byte()
             Dim xIV_byte As Byte()
             If xunicode_utf16 Then
-                xFil = New System.Text.UnicodeEncoding().GetBytes(xkey.PadRight(16, "*"c))
+                xkey_byte = New System.Text.UnicodeEncoding().GetBytes(xkey.PadRight(16, "*"c))
                 xIV_byte = New System.Text.UnicodeEncoding().GetBytes(xIV.PadRight(8, "*"c))
             Else
-                xFil = System.Text.Encoding.ASCII.GetBytes(xkey.PadRight(32, "*"c))
+                xkey_byte = System.Text.Encoding.ASCII.GetBytes(xkey.PadRight(32, "*"c))
                 xIV_byte = System.Text.Encoding.ASCII.GetBytes(xIV.PadRight(16, "*"c))
             End If
 
@@ -170,7 +170,7 @@ Public Class Class_crypt
             ' Write the encrypted data to a stream.
             Dim xRijndaelManaged As System.Security.Cryptography.RijndaelManaged = New System.Security.Cryptography.RijndaelManaged()
             Dim xCryptoStream As CryptoStream = New CryptoStream(xFileStreamWrite, _
-                        xRijndaelManaged.CreateEncryptor(xFil, xIV_byte), _
+                        xRijndaelManaged.CreateEncryptor(xkey_byte, xIV_byte), _
                         CryptoStreamMode.Write)
             Dim xBuffer As Byte() = New Byte(BufferSize) {}
             Dim FileSize As Long = xFileStreamRead.Length
