@@ -61,7 +61,6 @@ Public Class Class_Allgemein
 
     Function instr_count(ByVal xtext As String, ByVal xzeichen As String) As Integer
         Dim xreturn As Integer = 0
-        Dim option_text As String = ""
 
         ' Empty text returns 0.
         If xtext = "" Then

@@ -25,7 +25,6 @@ Public Class Class_crypt
     Function start_crypt() As Boolean
         Dim xantwort As Integer
         Dim xmeldung As String = ""
-        Dim xlength As Integer
         Dim xlength_iv As Integer
 
         Class_h_log.write_log(vlog_eventlog, vlog_file, vlog_table, False, "Start", "start_crypt()", "Update Start")
@@ -123,7 +122,7 @@ Public Class Class_crypt
         xInitVect = Microsoft.VisualBasic.Left(xInitVect, xlength_iv)
         Dim xunicode_utf16 As Boolean = f.crypt_utf16.Checked
         Class_h_log.write_log(vlog_eventlog, vlog_file, vlog_table, True, "start_crypt()", "Crypt", xcrypt_typ)
-        If EnCrypt_File(xdatei_eingabe, xdatei_ziel, Microsoft.VisualBasic.Left(xkey, xkey_length), Microsoft.VisualBasic.Left(xInitVect, xlength_iv), xunicode_utf16) = False Then
+        If EnCrypt_File(xdatei_eingabe, xdatei_ziel, xkey, xInitVect, xunicode_utf16) = False Then
             Exit Function
         Else
             status_show("Die Datei '" & xdatei_eingabe & "' wurde verschlüsselt.", False)
@@ -255,8 +254,6 @@ Public Class Class_crypt
         End If
 
         Dim xdatei_eingabe As String = f.datei.Text
-        Dim xdatei_ziel As String = ""
-        Dim xsave_dir As String = ""
         If Class_h_file.exists(xdatei_eingabe) = False Then
             Antwort = MsgBox("Die Datei '" & xdatei_eingabe & "' wurde nicht gefunden.", MsgBoxStyle.Critical, vcaption)
 

@@ -132,7 +132,6 @@ Public Class Class_h
     Public Shared Function shell_run_short(ByVal xprogramm As String, ByVal xsilent As Boolean, ByVal xcaption As String) As Boolean
         Dim xok As Boolean = False
         Try
-            Dim p As New Process ' Creates a process
             Process.Start(xprogramm)
             xok = True
         Catch ex As Exception

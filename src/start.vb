@@ -39,8 +39,6 @@ Public Class start
     Private Sub Timer_update_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles Timer_update.Tick
         Timer_update.Enabled = False
 
-        Dim crypts As New Class_crypt
-
         System.Windows.Forms.Application.DoEvents() 'Formular aktualisieren
     End Sub
 
