@@ -288,10 +288,10 @@ Public Class Class_h
             fs = New System.IO.FileStream(xdatei, System.IO.FileMode.Create, System.IO.FileAccess.Write, System.IO.FileShare.Write)
             sw = New System.IO.StreamWriter(fs, System.Text.Encoding.Default)
 
-            For i As Integer = 0 To CInt(xXml.FirstChild.Attributes.Count - 1)
-                xzeile = LCase(xXml.FirstChild.Attributes(i).Name.ToString)
+            For i As Integer = 0 To xXml.FirstChild.Attributes.Count - 1
+                xzeile = LCase(xXml.FirstChild.Attributes(i).Name)
                 xzeile = xzeile & "="
-                xzeile = xzeile & xXml.FirstChild.Attributes(i).InnerText.ToString
+                xzeile = xzeile & xXml.FirstChild.Attributes(i).InnerText
                 If xXml.FirstChild.Attributes(i).Name.StartsWith("Zeile_") Then xzeile = xXml.FirstChild.Attributes(i).InnerText
                 sw.WriteLine(xzeile)
             Next
