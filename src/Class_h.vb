@@ -83,8 +83,8 @@ Public Class Class_h
             Dim encrypt As New System.Security.Cryptography.CryptoStream( _
               msEncrypt, rm.CreateEncryptor, _
               System.Security.Cryptography.CryptoStreamMode.Write)
-            Dim xCipher As Byte() = System.Text.Encoding.UTF8.GetBytes(xtext)
-            encrypt.Write(xCipher, 0, xCipher.Length)
+            Dim xPlain As Byte() = System.Text.Encoding.UTF8.GetBytes(xtext)
+            encrypt.Write(xPlain, 0, xPlain.Length)
             encrypt.FlushFinalBlock()
             Dim Pack As Byte() = msEncrypt.ToArray
             Dim Transport As String = Convert.ToBase64String(Pack)
@@ -106,8 +106,8 @@ Public Class Class_h
             Dim passPhrase As Byte() = _
               md5.ComputeHash(System.Text.Encoding.UTF8.GetBytes(xkey))
             md5.Clear()
-            Dim Array As Byte() = System.Convert.FromBase64String(xtext)
-            Dim msDecrypt As New System.IO.MemoryStream(Array)
+            Dim Pack As Byte() = System.Convert.FromBase64String(xtext)
+            Dim msDecrypt As New System.IO.MemoryStream(Pack)
             Dim iv As Byte() = New Byte(length - 1) {}
             msDecrypt.Read(iv, 0, length)
             rm.IV = iv
@@ -115,10 +115,10 @@ Public Class Class_h
             Dim decrypt As New System.Security.Cryptography.CryptoStream( _
               msDecrypt, rm.CreateDecryptor, _
               System.Security.Cryptography.CryptoStreamMode.Read)
-            Dim xCipher As Byte() = New Byte(msDecrypt.Length - length) {}
-            Dim len As Integer = decrypt.Read(xCipher, 0, xCipher.Length)
+            Dim xPlain As Byte() = New Byte(msDecrypt.Length - length) {}
+            Dim len As Integer = decrypt.Read(xPlain, 0, xPlain.Length)
             Dim plainText As String = System.Text.Encoding.UTF8. _
-                                      GetString(xCipher, 0, len)
+                                      GetString(xPlain, 0, len)
             decrypt.Close()
             rm.Clear()
             Return plainText
