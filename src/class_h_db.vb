@@ -366,7 +366,6 @@ Public Class class_h_db
                 Class_h.error_description = Err.Description
                 Db_execute = -1
                 If xopen = False Then
-                    db_close()
                     db_set_default()
                 End If
             Finally
