@@ -272,8 +272,6 @@ Public Class Class_h
                             xNodeRoot.Attributes.Append(CType(xNode, System.Xml.XmlAttribute))
                         End If
                     End While
-                    sr.Close()
-                    fs.Close()
                 End Using
             End If
 
